@@ -109,6 +109,11 @@ Public Class RJButtonTests
 
         b.Enabled = False
         AssertPixel(Color.Silver, Render(b), 1, 1)
+        b.Enabled = True
+
+        b.BorderRadius = 4
+        b.BorderSize = 4
+        AssertPixel(Color.Red, Render(b), 75, 4)
     End Sub
 
     <Fact>

@@ -388,6 +388,12 @@ Public Class RJButton
         If diameter > rect.Width Then diameter = rect.Width
         If diameter > rect.Height Then diameter = rect.Height
 
+        ' A radius of zero or less gives square corners, as arcs of no size are not valid.
+        If diameter <= 0 Then
+            path.AddRectangle(rect)
+            Return path
+        End If
+
         path.StartFigure()
         path.AddArc(rect.X, rect.Y, diameter, diameter, 180, 90)
         path.AddArc(rect.Right - diameter, rect.Y, diameter, diameter, 270, 90)
@@ -446,7 +452,8 @@ Public Class RJButton
                 If _borderSize >= 1 Then
                     ' The border path uses the rectangle shrunk by BorderSize and a radius reduced
                     ' by the same amount, so it follows the fill's curve. With size 2 and radius
-                    ' 20, it is 146x36 at (2,2) with radius 18.
+                    ' 20, it is 146x36 at (2,2) with radius 18. A size that reaches the radius
+                    ' gives the border square corners.
                     Using pathBorder As GraphicsPath = GetFigurePath(rectBorder, _borderRadius - _borderSize)
                         Dim penColor As Color = If(Enabled, _borderColor, Color.Silver)
                         Using pen As New Pen(penColor, _borderSize)
@@ -538,6 +545,7 @@ Public Class RJButton
         Using textBrush As New SolidBrush(txtColor)
             g.DrawString(Text, Font, textBrush, rectText, sf)
         End Using
+        sf.Dispose()
 
         ' --- Badge de atajo ---
         If _showShortcut AndAlso Not String.IsNullOrEmpty(_shortcutText) Then
@@ -585,8 +593,9 @@ Public Class RJButton
 
             ' Texto centrado
             Using shortcutBrush As New SolidBrush(_shortcutTextColor)
-                Dim sfShortcut As New StringFormat With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
-                g.DrawString(_shortcutText, _shortcutFont, shortcutBrush, rectShortcut, sfShortcut)
+                Using sfShortcut As New StringFormat With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
+                    g.DrawString(_shortcutText, _shortcutFont, shortcutBrush, rectShortcut, sfShortcut)
+                End Using
             End Using
         End If
 
