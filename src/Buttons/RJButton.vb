@@ -576,11 +576,11 @@ Public Class RJButton
                     x = offsetText
                     ' Bottom badges sit 4 pixels above the bottom edge, while top badges sit 2
                     ' pixels below the top.
-                    y = Me.Height - badgeSize.Height - 2 * 2 ' margen inferior
+                    y = Me.Height - badgeSize.Height - 2 * paddingVertical ' margen inferior
 
                 Case BadgeLocation.BottomRight
                     x = Me.Width - badgeSize.Width - offsetText
-                    y = Me.Height - badgeSize.Height - 2 * 2 ' margen inferior
+                    y = Me.Height - badgeSize.Height - 2 * paddingVertical ' margen inferior
             End Select
 
             ' Rectángulo final del badge
