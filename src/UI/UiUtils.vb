@@ -12,8 +12,7 @@ Public Module UiUtils
         If contenedor Is Nothing Then Return
         For Each ctrl As Control In contenedor.Controls
             If TypeOf ctrl Is RJButton Then
-                Dim btn As RJButton = DirectCast(ctrl, RJButton)
-                btn.ShowShortcut = mostrar
+                DirectCast(ctrl, RJButton).ShowShortcut = mostrar
             End If
             If ctrl.HasChildren Then
                 ConfigurarAtajosGlobal(ctrl, mostrar)
